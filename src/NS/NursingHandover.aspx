@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeFile="NursingHandover.aspx.vb"
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="NursingHandover.aspx.vb"
     Inherits="NS_NursingHandover" %>
 
 <!DOCTYPE html>
