@@ -7,7 +7,10 @@
 <head id="Head1">
     <title>Nursing Handover
     </title>
-   
+    <link href="../Content/themes/base/jquery.ui.all.css" rel="stylesheet" type="text/css" />
+    <script src="../Scripts/jquery-1.7.1.min.js" type="text/javascript"></script>
+    <script src="../Scripts/jquery-ui-1.8.20.min.js" type="text/javascript"></script>
+    <script src="NursingHandover.js" type="text/javascript"></script>
 </head>
 <body style="height: 100%; overflow: hidden; margin: 0; padding: 0">
     <form id="form1" runat="server">
@@ -77,6 +80,7 @@
                         </div>
                         <asp:Repeater runat="server" ID="RptPatientList" Visible="true">
                             <HeaderTemplate>
+                                <table id="tblPatientList">
                                 <tbody>
                                     <tr class='RwHead'>
                                         <th runat="server" style="width: 5%;" id="thConfirm">Handover<input type="checkbox" id="ChkMarkall" runat="server" />
@@ -143,6 +147,7 @@
 
                         <asp:Repeater runat="server" ID="RptApprovalPending" Visible="false">
                             <HeaderTemplate>
+                                <table>
                                 <tbody>
                                     <tr class='RwHead'>
                                         <th runat="server" style="width: 4%;" id="thDutyDate">Duty Date
