@@ -1,6 +1,7 @@
 ' Drives the hosted page over HTTP with full postbacks, as ./site.sh test serves it. Each test puts its own nurses A, B and C
 ' and in-patients P1 to P3 of one station, and P9 of another, into the database under codes of its own.
 Public Class NursingHandoverPageTests
+    Private Shared ReadOnly SiteUrl As String = If(Environment.GetEnvironmentVariable("SITE_URL"), "http://127.0.0.1:8080/")
     Private ReadOnly Prefix As String = Guid.NewGuid().ToString("N").Substring(0, 8)
 
     Public Sub New()
@@ -32,7 +33,7 @@ Public Class NursingHandoverPageTests
 
     Private Class Browser
         Private ReadOnly Client As New HttpClient(New HttpClientHandler With {.CookieContainer = New CookieContainer}) With {
-            .BaseAddress = New Uri(If(Environment.GetEnvironmentVariable("SITE_URL"), "http://127.0.0.1:8080/"))}
+            .BaseAddress = New Uri(SiteUrl)}
         Public Html As String
 
         Public Sub New(ByVal UserCode As String, ByVal Prefix As String)
@@ -149,5 +150,14 @@ Public Class NursingHandoverPageTests
         Assert.Null(Page.Row(Prefix & "P2"))
         Page.Post("rdBtn_Handover")
         Assert.Null(Page.Row(Prefix & "P3"))
+    End Sub
+
+    <Fact>
+    Public Sub NurseListFindsNursesByPartOfTheirName()
+        Dim Client As New HttpClient With {.BaseAddress = New Uri(SiteUrl)}
+        Dim Json As String = Client.GetStringAsync("NS/NurseList.axd?term=se B" & Prefix).Result
+        Assert.Contains("""NurseName"":""Nurse B" & Prefix & """,""NurseCode"":""" & Prefix & "B"",""UserCode"":""" & Prefix & "B""", Json)
+        Assert.DoesNotContain("Nurse A" & Prefix, Json)
+        Assert.Equal("[]", Client.GetStringAsync("NS/NurseList.axd?term=" & Prefix & "nobody").Result)
     End Sub
 End Class
