@@ -2,43 +2,42 @@ Namespace Cylaza.Mediware.CAS.Domain
     Public Class NurseCallLogBLL
         ' Saves one handover from the signed-in user with a line per handed-over patient, and cancels the lines in CancelList, in one transaction.
         Public Function SaveNursingHandover(ByVal Handover As Core.NursingHandover, ByVal HandoverList As List(Of Core.NursingHandoverPntDtls), ByVal CancelList As List(Of Core.NursingHandoverPntDtls)) As Boolean
-            Try
-                Using con As SqliteConnection = Open(), trans As SqliteTransaction = con.BeginTransaction()
-                    If HandoverList.Count > 0 Then
-                        Command(con, "INSERT INTO NursingHandover (ndc_nurseuscode, ndc_tonurseuscode, ndc_remarks, ndd_dutydate) VALUES (@p0, @p1, @p2, @p3)",
-                                HttpContext.Current.Session("UserCode"), Handover.Tonursecode, Handover.remarks, Handover.dutydate).ExecuteNonQuery()
-                        Dim slno As Object = Command(con, "SELECT last_insert_rowid()").ExecuteScalar()
-                        For Each PatDetails As Core.NursingHandoverPntDtls In HandoverList
-                            Command(con, "INSERT INTO NursingHandoverPatient (ndc_slno, PT_NO, ns_Code) VALUES (@p0, @p1, @p2)", slno, PatDetails.PtNO, PatDetails.nsCode).ExecuteNonQuery()
-                        Next
-                    End If
-                    For Each PatDetails As Core.NursingHandoverPntDtls In CancelList
-                        Command(con, "UPDATE NursingHandoverPatient SET CancelStatus = 'Y', CancelReason = @p2 WHERE ndc_slno = @p0 AND PT_NO = @p1",
-                                PatDetails.HandOverSlno, PatDetails.PtNO, Handover.CancelReason).ExecuteNonQuery()
+            Return Save("SaveNursingHandover", Sub(con)
+                If HandoverList.Count > 0 Then
+                    Command(con, "INSERT INTO NursingHandover (ndc_nurseuscode, ndc_tonurseuscode, ndc_remarks, ndd_dutydate) VALUES (@p0, @p1, @p2, @p3)",
+                            HttpContext.Current.Session("UserCode"), Handover.Tonursecode, Handover.remarks, Handover.dutydate).ExecuteNonQuery()
+                    Dim slno As Object = Command(con, "SELECT last_insert_rowid()").ExecuteScalar()
+                    For Each PatDetails As Core.NursingHandoverPntDtls In HandoverList
+                        Command(con, "INSERT INTO NursingHandoverPatient (ndc_slno, PT_NO, ns_Code) VALUES (@p0, @p1, @p2)", slno, PatDetails.PtNO, PatDetails.nsCode).ExecuteNonQuery()
                     Next
-                    trans.Commit()
-                End Using
-                Return True
-            Catch ex As Exception
-                Dim objError As New GenFunction
-                objError.AddToLogFile("Method : SaveNursingHandover , Exception: " & ex.Message, ex, "", "")
-                Return False
-            End Try
+                End If
+                For Each PatDetails As Core.NursingHandoverPntDtls In CancelList
+                    Command(con, "UPDATE NursingHandoverPatient SET CancelStatus = 'Y', CancelReason = @p2 WHERE ndc_slno = @p0 AND PT_NO = @p1",
+                            PatDetails.HandOverSlno, PatDetails.PtNO, Handover.CancelReason).ExecuteNonQuery()
+                Next
+            End Sub)
         End Function
 
         Public Function ApprovalMarkingNursingHandover(ByVal ApproveList As List(Of Core.NursingHandoverPntDtls)) As Boolean
+            Return Save("ApprovalMarkingNursingHandover", Sub(con)
+                For Each PatDetails As Core.NursingHandoverPntDtls In ApproveList
+                    Command(con, "UPDATE NursingHandoverPatient SET ApproveStatus = @p2 WHERE ndc_slno = @p0 AND PT_NO = @p1",
+                            PatDetails.HandOverSlno, PatDetails.PtNO, PatDetails.nsApprove).ExecuteNonQuery()
+                Next
+            End Sub)
+        End Function
+
+        ' Runs Work in one transaction: True when it is committed; False, logged, when it fails.
+        Private Function Save(ByVal Method As String, ByVal Work As Action(Of SqliteConnection)) As Boolean
             Try
                 Using con As SqliteConnection = Open(), trans As SqliteTransaction = con.BeginTransaction()
-                    For Each PatDetails As Core.NursingHandoverPntDtls In ApproveList
-                        Command(con, "UPDATE NursingHandoverPatient SET ApproveStatus = @p2 WHERE ndc_slno = @p0 AND PT_NO = @p1",
-                                PatDetails.HandOverSlno, PatDetails.PtNO, PatDetails.nsApprove).ExecuteNonQuery()
-                    Next
+                    Work(con)
                     trans.Commit()
                 End Using
                 Return True
             Catch ex As Exception
                 Dim objError As New GenFunction
-                objError.AddToLogFile("Method : ApprovalMarkingNursingHandover , Exception: " & ex.Message, ex, "", "")
+                objError.AddToLogFile("Method : " & Method & " , Exception: " & ex.Message, ex, "", "")
                 Return False
             End Try
         End Function
