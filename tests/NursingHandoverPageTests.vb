@@ -53,7 +53,7 @@ Public Class NursingHandoverPageTests
             Return Html
         End Function
 
-        ' The listed row of a patient, or "" when the patient is not listed.
+        ' The listed row of a patient, or Nothing when the patient is not listed.
         Public Function Row(ByVal PtNo As String) As String
             Return Html.Split({"<tr class='RwData'>"}, StringSplitOptions.None).Skip(1).FirstOrDefault(Function(r) r.Contains("value=""" & PtNo & """"))
         End Function
