@@ -93,6 +93,7 @@ Public Class NS_NursingHandover
         Catch ex As Exception
             Dim objError As New GenFunction
             objError.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name & " , Exception: " & ex.Message & " Exception Path : " & System.Web.HttpContext.Current.Request.RawUrl(), ex, "", "")
+            RunScript("ShowError('Error','Failed to load patient list');")
         End Try
     End Sub
     Private Sub RunScript(ByVal Script As String, Optional ByVal addScriptTag As Boolean = False)
@@ -214,6 +215,8 @@ Public Class NS_NursingHandover
         Catch ex As Exception
             Dim objError As New GenFunction
             objError.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name & " , Exception: " & ex.Message & " Exception Path : " & System.Web.HttpContext.Current.Request.RawUrl(), ex, "", "")
+            RunScript("ShowError('Error','Failed to save');")
+            LoadPatientList()
         End Try
     End Sub
     Protected Sub btSave_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btSave.Click

@@ -71,6 +71,9 @@ Public Class NursingHandoverPageTests
         Assert.NotNull(Page.Row(Prefix & "P1"))
         Assert.NotNull(Page.Row(Prefix & "P3"))
         Assert.Null(Page.Row(Prefix & "P9"))
+        ' A user mapped to a nurse with no nurse code: the list cannot load, and the page says so.
+        Exec("INSERT INTO Nurse VALUES (NULL, @p0, @p0)", Prefix & "D")
+        Assert.Contains("ShowError('Error','Failed to load patient list')", New Browser(Prefix & "D", Prefix).Html)
     End Sub
 
     <Fact>
