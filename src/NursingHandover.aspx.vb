@@ -46,7 +46,6 @@ Public Class NS_NursingHandover
         Dim dtList As New DataTable
         Dim dtToNurse As New DataTable
         Dim searchstr As String = ""
-        Dim RoomNo As String
         Try
             dtToNurse = objUserProfileBLL.GetNurseUserbyUsCode(HttpContext.Current.Session("UserCode"))
             If Not IsNothing(dtToNurse) AndAlso dtToNurse.Rows.Count > 0 Then
@@ -62,7 +61,6 @@ Public Class NS_NursingHandover
                 btSave.Enabled = False
                 Exit Sub
             End If
-            Dim strQString As String = CStr(Session("NSCode"))
             If Session("NSCode") <> Nothing AndAlso Session("NSCode").ToString().ToUpper() <> "X" Then
 
 
